@@ -139,6 +139,11 @@ Partial Public Class Download
     Friend WithEvents Label2 As System.Windows.Forms.Label
     Friend WithEvents Label1 As System.Windows.Forms.Label
 
+    Private Sub Download_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        ' Starts fully transparent so the loop in Shown fades it in from 0 to 1.
+        Me.Opacity = 0.0
+    End Sub
+
     Private Sub Download_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Shown
         For a As Integer = 1 To 100 Step 5
             Me.Opacity = Me.Opacity + 0.05F
