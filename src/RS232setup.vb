@@ -99,6 +99,7 @@ Partial Public Class RS232setup
                         System.Threading.Thread.Sleep(5)
                     Next
                     Me.Close()
+                    Exit For
                 End If
                 F1 = False
             Next

@@ -4,26 +4,31 @@ Public Class UpdateTest
 
     ' A port name that no real device takes.
     Private Const Port As String = "/dev/ttyUSB9"
-    Private psd As Process
+    Private ReadOnly psds As New List(Of Process)
 
-    ' Starts the PSD stand-in on Port and waits until it has linked the port.
-    Private Sub PowerOn()
-        psd = Process.Start(New ProcessStartInfo("mono", Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "PsdStandIn.exe") & " " & Port) With {
+    ' Starts a PSD stand-in on Port, or on the port given, and waits until it has linked the port.
+    Private Sub PowerOn(Optional ByVal name As String = Port)
+        Dim psd As Process = Process.Start(New ProcessStartInfo("mono", Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "PsdStandIn.exe") & " " & name) With {
             .UseShellExecute = False, .RedirectStandardInput = True, .RedirectStandardOutput = True})
         psd.StandardOutput.ReadLine()
+        psds.Add(psd)
     End Sub
 
-    ' Powers the stand-in off and returns the records it printed.
+    ' Powers the stand-ins off and returns the records they printed.
     Private Function PowerOff() As String()
-        psd.StandardInput.Close()
-        Dim records As String() = psd.StandardOutput.ReadToEnd().Split({vbLf}, StringSplitOptions.RemoveEmptyEntries)
-        psd.WaitForExit()
-        Return records
+        Dim records As New List(Of String)
+        For Each psd In psds
+            psd.StandardInput.Close()
+            records.AddRange(psd.StandardOutput.ReadToEnd().Split({vbLf}, StringSplitOptions.RemoveEmptyEntries))
+            psd.WaitForExit()
+        Next
+        psds.Clear()
+        Return records.ToArray()
     End Function
 
-    ' Powers the stand-in off when a test failed before it did, so that the link goes with it.
+    ' Powers the stand-ins off when a test failed before it did, so that the links go with them.
     Public Sub Dispose() Implements IDisposable.Dispose
-        If psd IsNot Nothing AndAlso Not psd.HasExited Then PowerOff()
+        PowerOff()
     End Sub
 
     ' Runs the update screen and clicks EXIT once the update has ended; returns the screen's state then.
@@ -48,6 +53,24 @@ Public Class UpdateTest
         Assert.Equal(DialogResult.OK, setup.ShowDialog())
         PowerOff()
         Assert.Equal(Port, s_portname)
+    End Sub
+
+    <Fact>
+    Public Sub StepTwoTakesTheFirstOfTwoNewPorts()
+        ipn = SerialPort.GetPortNames()
+        UD_step = 2
+        Dim setup As New RS232setup
+        AddHandler setup.Shown,
+            Sub()
+                PowerOn()
+                PowerOn("/dev/ttyUSB8")
+            End Sub
+
+        Assert.Equal(DialogResult.OK, setup.ShowDialog())
+        Dim found As String() = SerialPort.GetPortNames().Except(ipn).ToArray()
+        PowerOff()
+        Assert.Equal(2, found.Length)
+        Assert.Equal(found(0), s_portname)
     End Sub
 
     <Fact>
