@@ -43,33 +43,20 @@ Public Class UpdateTest
         Return state
     End Function
 
-    <Fact>
-    Public Sub StepTwoTakesTheNewPort()
+    ' Step 2 keeps the first port that is new since step 1, with one PSD powered on or two at once.
+    <Theory>
+    <InlineData(Port)>
+    <InlineData(Port, "/dev/ttyUSB8")>
+    Public Sub StepTwoTakesTheFirstNewPort(ByVal ParamArray ports As String())
         ipn = SerialPort.GetPortNames()
         UD_step = 2
         Dim setup As New RS232setup
-        AddHandler setup.Shown, Sub() PowerOn()
-
-        Assert.Equal(DialogResult.OK, setup.ShowDialog())
-        PowerOff()
-        Assert.Equal(Port, s_portname)
-    End Sub
-
-    <Fact>
-    Public Sub StepTwoTakesTheFirstOfTwoNewPorts()
-        ipn = SerialPort.GetPortNames()
-        UD_step = 2
-        Dim setup As New RS232setup
-        AddHandler setup.Shown,
-            Sub()
-                PowerOn()
-                PowerOn("/dev/ttyUSB8")
-            End Sub
+        AddHandler setup.Shown, Sub() Array.ForEach(ports, AddressOf PowerOn)
 
         Assert.Equal(DialogResult.OK, setup.ShowDialog())
         Dim found As String() = SerialPort.GetPortNames().Except(ipn).ToArray()
         PowerOff()
-        Assert.Equal(2, found.Length)
+        Assert.Equal(ports.OrderBy(Function(name) name), found.OrderBy(Function(name) name))
         Assert.Equal(found(0), s_portname)
     End Sub
 
