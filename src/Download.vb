@@ -170,17 +170,17 @@ Partial Public Class Download
         System.Threading.Thread.Sleep(2000)
 
         'start writing firmware file
-        i10 = 1
+        line_index = 1
         ' Sends elements 1 to Length-1, so element 0 is never written.
-        While i10 <> fw.Length
-            Try : _serialPort.WriteLine(fw(i10)) : Catch ex As Exception : IO_Error() : Exit Sub : End Try
+        While line_index <> fw.Length
+            Try : _serialPort.WriteLine(fw(line_index)) : Catch ex As Exception : IO_Error() : Exit Sub : End Try
             System.Threading.Thread.Sleep(5)
-            download_progress.Value = Int(i10 / (fw.Length + ps.Length) * 100)
+            download_progress.Value = Int(line_index / (fw.Length + ps.Length) * 100)
             ' Str puts a leading space before non-negative numbers, which Mid from position 2
             ' removes, so " 45" shows as "45%".
-            Prog_Val.Text = Mid(Str(Int((i10 / (fw.Length + ps.Length)) * 100)), 2, Len(Str(Int((i10 / (fw.Length + ps.Length)) * 100)))) + "%"
+            Prog_Val.Text = Mid(Str(Int((line_index / (fw.Length + ps.Length)) * 100)), 2, Len(Str(Int((line_index / (fw.Length + ps.Length)) * 100)))) + "%"
             Prog_Val.Refresh()
-            i10 = i10 + 1
+            line_index = line_index + 1
         End While
         ' Skips input until "F", then discards the next two characters. Any gap longer than
         ' ReadTimeout fails the update.
@@ -202,14 +202,14 @@ Partial Public Class Download
         End While
 
         Try : _serialPort.WriteLine("P") : Catch ex As Exception : IO_Error() : Exit Sub : End Try
-        i10 = 1
-        While i10 <> ps.Length
-            Try : _serialPort.WriteLine(ps(i10)) : Catch ex As Exception : IO_Error() : Exit Sub : End Try
+        line_index = 1
+        While line_index <> ps.Length
+            Try : _serialPort.WriteLine(ps(line_index)) : Catch ex As Exception : IO_Error() : Exit Sub : End Try
             System.Threading.Thread.Sleep(5)
-            download_progress.Value = Int(((fw.Length + i10) / (fw.Length + ps.Length)) * 100)
-            Prog_Val.Text = Mid(Str(Int(((fw.Length + i10) / (fw.Length + ps.Length)) * 100)), 2, Len(Str(Int(((fw.Length + i10) / (fw.Length + ps.Length)) * 100)))) + "%"
+            download_progress.Value = Int(((fw.Length + line_index) / (fw.Length + ps.Length)) * 100)
+            Prog_Val.Text = Mid(Str(Int(((fw.Length + line_index) / (fw.Length + ps.Length)) * 100)), 2, Len(Str(Int(((fw.Length + line_index) / (fw.Length + ps.Length)) * 100)))) + "%"
             Prog_Val.Refresh()
-            i10 = i10 + 1
+            line_index = line_index + 1
         End While
         Try : Do : Loop Until Chr(_serialPort.ReadChar()) = "F" : Catch ex As Exception : IO_Error() : Exit Sub : End Try
         Try : _serialPort.ReadChar() : Catch ex As Exception : IO_Error() : Exit Sub : End Try

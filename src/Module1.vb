@@ -8,7 +8,7 @@ Module Module1
     Public cpn As String()
     Public s_portname As String
     Public _serialPort As SerialPort
-    Public i10 As Integer
+    Public line_index As Integer
     Public r_s As String
     ' The two firmware images, one line an element; element 0 is a title line that is never sent.
     Public fw As String()
