@@ -80,17 +80,17 @@ Partial Public Class RS232setup
     Private Sub COM_SEARCHER_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles COM_SEARCHER.Tick
         ' Stopped while checking and fading; it is restarted only when no new port is found.
         COM_SEARCHER.Stop()
-        Dim F1 As Boolean = False
+        Dim was_present As Boolean = False
         cpn = System.IO.Ports.SerialPort.GetPortNames
         ' A new port counts only when the list grows; ipn must already be filled in step 1.
         If cpn.Length > ipn.Length Then
             For N1 As Integer = 1 To cpn.Length
                 For N2 As Integer = 1 To ipn.Length
-                    ' F1 marks that this port was already present; the loops count from 1, hence
-                    ' the -1.
-                    If cpn(N1 - 1) = ipn(N2 - 1) Then F1 = True
+                    ' was_present marks that this port was already there; the loops count from 1,
+                    ' hence the -1.
+                    If cpn(N1 - 1) = ipn(N2 - 1) Then was_present = True
                 Next
-                If F1 = False Then
+                If was_present = False Then
                     s_portname = cpn(N1 - 1)
                     Me.DialogResult = System.Windows.Forms.DialogResult.OK
                     For i = 1 To 100 Step 5
@@ -101,7 +101,7 @@ Partial Public Class RS232setup
                     Me.Close()
                     Exit For
                 End If
-                F1 = False
+                was_present = False
             Next
 
         Else
