@@ -166,7 +166,7 @@ Partial Public Class Download
 
         Try : _serialPort.Open() : Catch ex As Exception : IO_Error() : Exit Sub : End Try
         ' WriteLine appends SerialPort.NewLine, so the command ends with CR plus that newline.
-        Try : _serialPort.WriteLine("w0300 BE" & Chr(13)) : Catch ex As Exception : IO_Error() : Exit Sub : End Try
+        Try : _serialPort.WriteLine("w0300 BE" & vbCr) : Catch ex As Exception : IO_Error() : Exit Sub : End Try
         System.Threading.Thread.Sleep(2000)
 
         'start writing firmware file
@@ -192,7 +192,7 @@ Partial Public Class Download
 
 
         Try : _serialPort.Open() : Catch ex As Exception : IO_Error() : Exit Sub : End Try
-        Try : _serialPort.WriteLine("w0300 BE" & Chr(13)) : Catch ex As Exception : IO_Error() : Exit Sub : End Try
+        Try : _serialPort.WriteLine("w0300 BE" & vbCr) : Catch ex As Exception : IO_Error() : Exit Sub : End Try
         r_s = ""
         ' Only the first 13 characters are compared, so text after the bootloader banner is
         ' ignored.
